@@ -368,7 +368,7 @@ Public Class mFrmSK3004
             .CntHP.mcntHP_Init()                                 'ヘッダー初期化
 
             .CntHP.mcntHP_NAME(0) = gHeaderTitle                  'プログラム名称
-            .CntHP.mcntHP_NAME(1) = gstrName                             '名称
+            .CntHP.mcntHP_NAME(1) = gstrIni名称                          '名称
             .CntHP.mcntHP_NAME(2) = gstrVER                          'VERsion
             .CntHP.mcntHP_NAME(3) = "店舗番号:"                          '店舗
             .CntHP.mcntHP_NAME(4) = Format(gintIni店舗, "####0")
