@@ -1808,7 +1808,7 @@ Public Class mFrmSK3004
                 End If
             End If
             '仕入先
-            If gudt項目Data(C_仕入先).mintFlag = 1 Then
+            If gudt項目Data(C_仕入先).mintFlag <> 0 Then
                 If gudt項目Data(C_仕入先).mintFlag = 10 Or _
                 gudt項目Data(C_仕入先).mintFlag = 11 Then
                     Call sub仕入先_範囲_To_集計()
@@ -1824,7 +1824,7 @@ Public Class mFrmSK3004
                 End If
             End If
             'メーカー
-            If gudt項目Data(C_メーカー).mintFlag = 1 Then
+            If gudt項目Data(C_メーカー).mintFlag <> 0 Then
                 If gudt項目Data(C_メーカー).mintFlag = 10 Or _
                 gudt項目Data(C_メーカー).mintFlag = 11 Then
                     Call subメーカー_範囲_To_集計()
