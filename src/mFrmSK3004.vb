@@ -471,8 +471,9 @@ Public Class mFrmSK3004
             ' first display.
             subCommand_処理()
             ' ShowDialog blocks until the print range form closes. This host form then closes and
-            ' the program ends.
+            ' the program ends; Mono closes no disabled form, so it is enabled first.
             .ShowDialog()
+            Me.Enabled = True
             Me.Close()
         End With
     End Sub
@@ -547,9 +548,9 @@ Public Class mFrmSK3004
                 End With
                 rdr.Close()
 
-                ' If deserialization fails, a message is shown and the form closes without loading
-                ' item data.
-                Me.Close()
+                ' If deserialization fails, a message is shown and the program ends without loading
+                ' item data, as it does when the settings file or the database fails.
+                End
 
             End Try
 
