@@ -59,7 +59,7 @@ Public Class FrmSK3004_設定
         Dim strFile As String = gstrAPL_PATH & gFrmプリント範囲.mstr画面定義_File
 
         frmMain.mXml画面定義.Xmlプリンター = strPrinter
-        Dim wr As New IO.StreamWriter(strFile, False, Text.Encoding.GetEncoding("Shift_JIS"))
+        Dim wr As New IO.StreamWriter(strFile, False, System.Text.Encoding.GetEncoding("Shift_JIS"))
         Try
             Dim serializer As New Xml.Serialization.XmlSerializer(GetType(mFrmSK3004.XmlData))
             serializer.Serialize(wr, frmMain.mXml画面定義)
