@@ -65,12 +65,15 @@ Public Class Frm選択
     Protected Overridable Sub subSET()
     End Sub
 
-    Protected Overrides Sub OnLoad(ByVal e As EventArgs)
-        lst.Items.Clear()
-        For intI As Integer = 0 To mintCd.Length - 1
-            lst.Items.Add(Format(mintCd(intI), "00000") & "  " & mstrNm(intI), mblnSel(intI))
-        Next
-        MyBase.OnLoad(e)
+    '表示の度に、確定しているチェックで一覧を作る(Load は最初の表示だけ)
+    Protected Overrides Sub OnVisibleChanged(ByVal e As EventArgs)
+        If Visible Then
+            lst.Items.Clear()
+            For intI As Integer = 0 To mintCd.Length - 1
+                lst.Items.Add(Format(mintCd(intI), "00000") & "  " & mstrNm(intI), mblnSel(intI))
+            Next
+        End If
+        MyBase.OnVisibleChanged(e)
     End Sub
 
     Private Sub subBtn_Click(ByVal sender As Object, ByVal e As EventArgs)
