@@ -58,6 +58,7 @@ Public Class ProgramRun
         Try
             FreshStart()
             Dim frm As New mFrmSK3004
+            Dim colForms As Form() = {gFrmプリント範囲, Frm集計明細.mFrm集計明細.gFrm集計明細, gFrmMs_Get, frm}
             AddHandler Application.ThreadException, Sub(s, e)
                                                         mErr = e.Exception
                                                         Application.ExitThread()
@@ -69,6 +70,13 @@ Public Class ProgramRun
             tmr.Start()
             Application.Run(frm)
             tmr.Stop()
+            'The run's forms go now, owned ones first: Mono's finalizer would lay a dead owner out again.
+            For Each f As Form In colForms
+                For Each o As Form In f.OwnedForms
+                    o.Dispose()
+                Next
+                f.Dispose()
+            Next
         Catch ex As Exception
             mErr = ex
         End Try
