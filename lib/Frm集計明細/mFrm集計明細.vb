@@ -7,8 +7,8 @@ Public Module mFrm集計明細
 End Module
 
 ''' <summary>
-''' URTZM の集計フォーム。表示される度に gcnnMate で集計を1回行い、結果を gudtOutTable_1 に
-''' 置いて閉じる（モーダルで閉じたフォームは隠れるだけなので、同じインスタンスを再表示できる）。
+''' URTZM の集計フォーム。ShowDialog の度に gcnnMate で集計を1回行い、結果を gudtOutTable_1 に
+''' 置いて隠れる（同じインスタンスを何度でも使える）。
 ''' </summary>
 Public Class Frm集計明細
     Inherits Form
@@ -105,22 +105,27 @@ Public Class Frm集計明細
         mudtKISETU_SET = {} : mintKISETU_Free_MAX = 0 : mblnKisetuFree = False
     End Sub
 
-    ' Shown は最初の表示でしか起きないため、表示される度（VisibleChanged）にメッセージループから集計する
-    Private Sub Frm集計明細_VisibleChanged(ByVal sender As Object, ByVal e As EventArgs) Handles Me.VisibleChanged
-        If Me.Visible Then Me.BeginInvoke(New MethodInvoker(AddressOf sub表示時処理))
-    End Sub
-
-    Private Sub sub表示時処理()
+    ''' <summary>
+    ''' 集計を1回行い、結果を gudtOutTable_1 に置いて戻る。集計中はこのフォームを表示しておく。
+    ''' （表示イベントから集計して閉じる形は、Mono のウィンドウマネージャの下では ShowDialog と
+    ''' 1対1に追従しないため、呼出しの中で集計する）
+    ''' </summary>
+    Public Shadows Function ShowDialog() As DialogResult
         Try
-            Me.Refresh()
+            '最小化の指定ならウィンドウは出さない（Mono は最小化したウィンドウを隠せず、アイコンが残る）
+            If Me.WindowState <> FormWindowState.Minimized Then
+                Me.Show()
+                Me.Refresh()
+            End If
             sub集計処理()
         Catch ex As Exception
             gudtOutTable_1 = New DataTable
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            Me.Close()
+            Me.Hide()
         End Try
-    End Sub
+        Return DialogResult.OK
+    End Function
 
     ''' <summary>パラメータから SQL を組み、gcnnMate で実行して gudtOutTable_1 に置く</summary>
     Public Sub sub集計処理()

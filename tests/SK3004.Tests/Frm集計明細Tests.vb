@@ -82,12 +82,9 @@ Public Class Frm集計明細Tests
     End Function
 
     <Fact>
-    Public Sub 表示の度に集計して閉じる()
-        ' tmr: a form that doesn't close itself is closed after 10 s (and the asserts fail)
-        Using cnn = fncOpen(), frm As New Frm集計明細.Frm集計明細, tmr As New System.Windows.Forms.Timer With {.Interval = 10000}
+    Public Sub ShowDialogの度に集計して隠れる()
+        Using cnn = fncOpen(), frm As New Frm集計明細.Frm集計明細
             frm.gcnnMate = cnn
-            AddHandler tmr.Tick, Sub() frm.Close()
-            tmr.Start()
             ' pass 1: stock held on one day, per store and brand
             subPara(frm, 20240201, 20240201)
             frm.ShowDialog()
