@@ -54,7 +54,9 @@ Namespace Document
             Dim i As Integer = 0
             Using pd As New PrintDocument
                 If printerName <> "" Then pd.PrinterSettings.PrinterName = printerName
-                pd.DefaultPageSettings.Landscape = True
+                ' the paper itself laid sideways: Mono hands Landscape to CUPS as a job option, which
+                ' turns every page after the first back to portrait and cuts it off
+                pd.DefaultPageSettings.PaperSize = New PaperSize("A4", CInt(Page.PageWidth * 100), CInt(Page.PageHeight * 100))
                 pd.PrintController = New StandardPrintController
                 AddHandler pd.PrintPage,
                     Sub(sender As Object, e As PrintPageEventArgs)

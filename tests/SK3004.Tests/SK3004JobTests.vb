@@ -178,7 +178,10 @@ Public Class SK3004JobTests
         Next
         Assert.Single(colNew)
         Threading.Thread.Sleep(1000)
-        Assert.Equal(6, PdfSharp.Pdf.IO.PdfReader.Open(colNew(0), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import).PageCount)
+        Dim pdf = PdfSharp.Pdf.IO.PdfReader.Open(colNew(0), PdfSharp.Pdf.IO.PdfDocumentOpenMode.Import)
+        Assert.Equal(6, pdf.PageCount)
+        'every page landscape as laid out, none turned back to portrait
+        Assert.All(pdf.Pages.Cast(Of PdfSharp.Pdf.PdfPage), Sub(p) Assert.Equal("0 True", $"{p.Rotate} {p.Width.Point > p.Height.Point}"))
     End Sub
 
     <Fact>
