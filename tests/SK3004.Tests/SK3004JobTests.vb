@@ -299,4 +299,35 @@ Public Class SK3004JobTests
         Assert.Equal({"1-1:800", "1-2:0", "2-1:0", "2-2:0"}, colKeys)
     End Sub
 
+    <Fact>
+    Public Sub SupplierAndBrandLists_OnlyTickedCodesAggregated()
+        Call New ProgramRun().Run(Function() F(1))
+        Dim strXml As String = IO.File.ReadAllText(ProgramRun.DefinitionFile, SJIS)
+        IO.File.WriteAllText(ProgramRun.DefinitionFile, strXml.Replace("Dummy,仕入先*:      ,0000,", "Dummy,仕入先*:      ,0010,") _
+                             .Replace("Dummy,ブランド*:  ,0000,", "Dummy,ブランド*:  ,0010,"), SJIS)
+        'each store's rows come from the supplier of the same code; store 1 also sells 50 of brand 2
+        TestDb.Exec("UPDATE urtzm SET siire = tenpo; INSERT INTO siire VALUES (1,1,'仕入先１'),(1,2,'仕入先２'),(1,3,'仕入先３');" &
+                    "INSERT INTO urtzm (hiduke,tenpo,maker,siire,uri_ukei,uri_dkei) VALUES (20261125,1,2,1,50,30)")
+        Dim colKeys As New List(Of String)
+        Call New ProgramRun().Run(Sub()
+                                      With gFrmプリント範囲.gFrm仕入選択
+                                          For intI As Integer = 0 To .mintSiire_Max - 1
+                                              .mudtSiire_SET(intI).blnSEL = .mudtSiire_SET(intI).intCd <> 3
+                                          Next
+                                      End With
+                                      With gFrmプリント範囲.gFrmメーカー選択
+                                          For intI As Integer = 0 To .mintmaker_Max - 1
+                                              .mudtmaker_SET(intI).blnSEL = .mudtmaker_SET(intI).intCd = 2
+                                          Next
+                                      End With
+                                      November()
+                                      gFrmプリント範囲.chk1_2.Checked = False
+                                      gFrmプリント範囲.chk1_3.Checked = False
+                                      F(8)
+                                      colKeys.AddRange(gdtbMain.Rows.Cast(Of DataRow).Select(Function(r) $"{r("TENPO")}-{r("MAKER")}:{r("URI_UKEI")}"))
+                                      F(1)
+                                  End Sub)
+        Assert.Equal({"1-2:50", "2-2:0", "3-2:0"}, colKeys)
+    End Sub
+
 End Class
