@@ -2341,7 +2341,7 @@ Public Class mFrmSK3004
                     strTenpoCode = " AND A.CD IN ( 0 "
                     For intI = 0 To intCnt - 1
                         If .gFrm店舗選択.mudtTENPO_SET(intI).blnTSEL = True Then
-                            strTenpoCode = strTenpoCode & "," & Format(.gFrm店舗選択.mudtTENPO_SET(intI).intCd, "####")
+                            strTenpoCode = strTenpoCode & "," & Format(.gFrm店舗選択.mudtTENPO_SET(intI).intCd, "###0")
                         End If
                     Next
                     strTenpoCode = strTenpoCode & " ) "
@@ -2359,7 +2359,7 @@ Public Class mFrmSK3004
                     strMakerCode = " AND B.CD IN ( 0 "
                     For intI = 0 To intCnt - 1
                         If .gFrmメーカー選択.mudtmaker_SET(intI).blnSEL = True Then
-                            strMakerCode = strMakerCode & "," & Format(.gFrmメーカー選択.mudtmaker_SET(intI).intCd, "#########")
+                            strMakerCode = strMakerCode & "," & Format(.gFrmメーカー選択.mudtmaker_SET(intI).intCd, "########0")
                         End If
                     Next
                     strMakerCode = strMakerCode & " ) "
