@@ -280,15 +280,11 @@ Public Class SK3004JobTests
         Assert.Equal(strPrinter & "|" & strPrinter, strHeader)
     End Sub
 
-    <Fact>
-    Public Sub StoreList_OnlyTickedStoresAggregated_BrandRowsFromMaster()
+    ''' <summary>Runs the program: ticks as the test says, November, 個別店舗 only, F8; gdtbMain's rows as TENPO-MAKER:URI_UKEI.</summary>
+    Private Shared Function StoreRows(ByVal tick As Action) As List(Of String)
         Dim colKeys As New List(Of String)
         Call New ProgramRun().Run(Sub()
-                                      With gFrmプリント範囲.gFrm店舗選択
-                                          For intI As Integer = 0 To .mintTenpo_Max - 1
-                                              .mudtTENPO_SET(intI).blnTSEL = .mudtTENPO_SET(intI).intCd <> 3
-                                          Next
-                                      End With
+                                      tick()
                                       November()
                                       gFrmプリント範囲.chk1_2.Checked = False
                                       gFrmプリント範囲.chk1_3.Checked = False
@@ -296,7 +292,19 @@ Public Class SK3004JobTests
                                       colKeys.AddRange(gdtbMain.Rows.Cast(Of DataRow).Select(Function(r) $"{r("TENPO")}-{r("MAKER")}:{r("URI_UKEI")}"))
                                       F(1)
                                   End Sub)
-        Assert.Equal({"1-1:800", "1-2:0", "2-1:0", "2-2:0"}, colKeys)
+        Return colKeys
+    End Function
+
+    <Fact>
+    Public Sub StoreList_OnlyTickedStoresAggregated_BrandRowsFromMaster()
+        Assert.Equal({"1-1:800", "1-2:0", "2-1:0", "2-2:0"},
+                     StoreRows(Sub()
+                                   With gFrmプリント範囲.gFrm店舗選択
+                                       For intI As Integer = 0 To .mintTenpo_Max - 1
+                                           .mudtTENPO_SET(intI).blnTSEL = .mudtTENPO_SET(intI).intCd <> 3
+                                       Next
+                                   End With
+                               End Sub))
     End Sub
 
     <Fact>
@@ -308,26 +316,19 @@ Public Class SK3004JobTests
         'each store's rows come from the supplier of the same code; store 1 also sells 50 of brand 2
         TestDb.Exec("UPDATE urtzm SET siire = tenpo; INSERT INTO siire VALUES (1,1,'仕入先１'),(1,2,'仕入先２'),(1,3,'仕入先３');" &
                     "INSERT INTO urtzm (hiduke,tenpo,maker,siire,uri_ukei,uri_dkei) VALUES (20261125,1,2,1,50,30)")
-        Dim colKeys As New List(Of String)
-        Call New ProgramRun().Run(Sub()
-                                      With gFrmプリント範囲.gFrm仕入選択
-                                          For intI As Integer = 0 To .mintSiire_Max - 1
-                                              .mudtSiire_SET(intI).blnSEL = .mudtSiire_SET(intI).intCd <> 3
-                                          Next
-                                      End With
-                                      With gFrmプリント範囲.gFrmメーカー選択
-                                          For intI As Integer = 0 To .mintmaker_Max - 1
-                                              .mudtmaker_SET(intI).blnSEL = .mudtmaker_SET(intI).intCd = 2
-                                          Next
-                                      End With
-                                      November()
-                                      gFrmプリント範囲.chk1_2.Checked = False
-                                      gFrmプリント範囲.chk1_3.Checked = False
-                                      F(8)
-                                      colKeys.AddRange(gdtbMain.Rows.Cast(Of DataRow).Select(Function(r) $"{r("TENPO")}-{r("MAKER")}:{r("URI_UKEI")}"))
-                                      F(1)
-                                  End Sub)
-        Assert.Equal({"1-2:50", "2-2:0", "3-2:0"}, colKeys)
+        Assert.Equal({"1-2:50", "2-2:0", "3-2:0"},
+                     StoreRows(Sub()
+                                   With gFrmプリント範囲.gFrm仕入選択
+                                       For intI As Integer = 0 To .mintSiire_Max - 1
+                                           .mudtSiire_SET(intI).blnSEL = .mudtSiire_SET(intI).intCd <> 3
+                                       Next
+                                   End With
+                                   With gFrmプリント範囲.gFrmメーカー選択
+                                       For intI As Integer = 0 To .mintmaker_Max - 1
+                                           .mudtmaker_SET(intI).blnSEL = .mudtmaker_SET(intI).intCd = 2
+                                       Next
+                                   End With
+                               End Sub))
     End Sub
 
 End Class
