@@ -91,19 +91,17 @@ Public Class RptSK3004_Out
         lblH5 = GrpHead.Controls(7)
         lblH6 = GrpHead.Controls(8)
         lblH7 = GrpHead.Controls(9)
-        ' C_得意先 to C_年月日 are used here only for their numeric values 10 to 20. Changing any of
-        ' those constants shifts these control bindings as well.
-        lblH8 = GrpHead.Controls(C_得意先)
-        lblH9 = GrpHead.Controls(C_担当者)
-        lblH10 = GrpHead.Controls(C_クラス)
-        lblH11 = GrpHead.Controls(C_委託)
-        lblH12 = GrpHead.Controls(C_レポート)
-        lblH13 = GrpHead.Controls(C_レジ)
-        lblH14 = GrpHead.Controls(C_品番)
-        lblH3 = GrpHead.Controls(C_カラー)
-        lblH2 = GrpHead.Controls(C_サイズ)
-        lblH1 = GrpHead.Controls(C_季節)
-        txtHead = GrpHead.Controls(C_年月日)
+        lblH8 = GrpHead.Controls(10)
+        lblH9 = GrpHead.Controls(11)
+        lblH10 = GrpHead.Controls(12)
+        lblH11 = GrpHead.Controls(13)
+        lblH12 = GrpHead.Controls(14)
+        lblH13 = GrpHead.Controls(15)
+        lblH14 = GrpHead.Controls(16)
+        lblH3 = GrpHead.Controls(17)
+        lblH2 = GrpHead.Controls(18)
+        lblH1 = GrpHead.Controls(19)
+        txtHead = GrpHead.Controls(20)
         lblDATE = GrpHead.Controls(21)
         Label1 = GrpHead.Controls(22)
         Label3 = GrpHead.Controls(23)
@@ -182,17 +180,15 @@ Public Class RptSK3004_Out
         txtSIR_UKEI = Detail.Controls(7)
         txtSIR_DKEI = Detail.Controls(8)
         txtURI_UKEI = Detail.Controls(9)
-        ' Same positional use of the constants as in the header, here for the Detail section's
-        ' controls 10 to 18.
-        txtURI_DKEI = Detail.Controls(C_得意先)
-        txtEM_ZAI_UKEI = Detail.Controls(C_担当者)
-        txtEM_ZAI_DKEI = Detail.Controls(C_クラス)
-        txtBAIBAI_UKEI = Detail.Controls(C_委託)
-        txtBAIBAI_DKEI = Detail.Controls(C_レポート)
-        txtEKI_RITU_UKEI = Detail.Controls(C_レジ)
-        txtEKI_RITU_DKEI = Detail.Controls(C_品番)
-        txtIDO_UKEI = Detail.Controls(C_カラー)
-        txtIDO_DKEI = Detail.Controls(C_サイズ)
+        txtURI_DKEI = Detail.Controls(10)
+        txtEM_ZAI_UKEI = Detail.Controls(11)
+        txtEM_ZAI_DKEI = Detail.Controls(12)
+        txtBAIBAI_UKEI = Detail.Controls(13)
+        txtBAIBAI_DKEI = Detail.Controls(14)
+        txtEKI_RITU_UKEI = Detail.Controls(15)
+        txtEKI_RITU_DKEI = Detail.Controls(16)
+        txtIDO_UKEI = Detail.Controls(17)
+        txtIDO_DKEI = Detail.Controls(18)
         txtTENPO_EKI_RITU_DKEI = GrpFTENPO.Controls(0)
         txtTENPO_EKI_RITU_UKEI = GrpFTENPO.Controls(1)
         txtTENPO_BAIBAI_DKEI = GrpFTENPO.Controls(2)
@@ -203,15 +199,14 @@ Public Class RptSK3004_Out
         txtTENPO_EM_ZAI_UKEI = GrpFTENPO.Controls(7)
         txtTENPO_SIR_UKEI = GrpFTENPO.Controls(8)
         txtTENPO_SIR_DKEI = GrpFTENPO.Controls(9)
-        ' Same positional use of the constants, here for the store-footer controls 10 to 17.
-        txtTENPO_BM_ZAI_DKEI = GrpFTENPO.Controls(C_得意先)
-        txtTENPO_BM_ZAI_UKEI = GrpFTENPO.Controls(C_担当者)
-        txtTENPO_CD = GrpFTENPO.Controls(C_クラス)
-        txtTENPO_NM = GrpFTENPO.Controls(C_委託)
-        txtF_NM_KEI = GrpFTENPO.Controls(C_レポート)
-        Line2 = GrpFTENPO.Controls(C_レジ)
-        txtTENPO_IDO_DKEI = GrpFTENPO.Controls(C_品番)
-        txtTENPO_IDO_UKEI = GrpFTENPO.Controls(C_カラー)
+        txtTENPO_BM_ZAI_DKEI = GrpFTENPO.Controls(10)
+        txtTENPO_BM_ZAI_UKEI = GrpFTENPO.Controls(11)
+        txtTENPO_CD = GrpFTENPO.Controls(12)
+        txtTENPO_NM = GrpFTENPO.Controls(13)
+        txtF_NM_KEI = GrpFTENPO.Controls(14)
+        Line2 = GrpFTENPO.Controls(15)
+        txtTENPO_IDO_DKEI = GrpFTENPO.Controls(16)
+        txtTENPO_IDO_UKEI = GrpFTENPO.Controls(17)
         txtTOTAL_M_ZENNEN = ReportFooter.Controls(0)
         txtTOTAL_M_KINGAKU = ReportFooter.Controls(1)
         txtTOTAL_M_KOSU = ReportFooter.Controls(2)
@@ -222,7 +217,7 @@ Public Class RptSK3004_Out
         txtTOTAL_D_KINGAKU = ReportFooter.Controls(7)
         txtTOTAL_D_KOSU = ReportFooter.Controls(8)
         Label7 = ReportFooter.Controls(9)
-        Line4 = ReportFooter.Controls(C_得意先)
+        Line4 = ReportFooter.Controls(10)
 
     End Sub
 
@@ -779,7 +774,7 @@ Public Class RptSK3004_Out
     ''' <summary>
     ''' Walks condition items 1 to C_年月日 and adds a row for each selected one, counting the added
     ''' rows in intJ. A flag of 1 adds the From/To texts from the print-range form. For items 1, 6,
-    ''' 7, 8 and 19, a flag equal to C_得意先 adds a fixed "自由選択" row with no To part.
+    ''' 7, 8 and 19, a flag of 10 adds a fixed "自由選択" row with no To part.
     ''' </summary>
     Private Sub Sub検索条件格納(ByRef dtbTitle As DataTable, ByRef intJ As Integer)
         Dim i_int As Integer
@@ -803,7 +798,7 @@ Public Class RptSK3004_Out
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
-                        If .gudt項目Data(i_int).mintFlag = C_得意先 Or .gudt項目Data(i_int).mintFlag = C_得意先 Then
+                        If .gudt項目Data(i_int).mintFlag = 10 Or .gudt項目Data(i_int).mintFlag = 10 Then
                             intJ += 1
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
@@ -873,7 +868,7 @@ Public Class RptSK3004_Out
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
-                        If .gudt項目Data(i_int).mintFlag = C_得意先 Or .gudt項目Data(i_int).mintFlag = C_得意先 Then
+                        If .gudt項目Data(i_int).mintFlag = 10 Or .gudt項目Data(i_int).mintFlag = 10 Then
                             intJ += 1
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
@@ -894,7 +889,7 @@ Public Class RptSK3004_Out
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
-                        If .gudt項目Data(i_int).mintFlag = C_得意先 Or .gudt項目Data(i_int).mintFlag = C_得意先 Then
+                        If .gudt項目Data(i_int).mintFlag = 10 Or .gudt項目Data(i_int).mintFlag = 10 Then
                             intJ += 1
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
@@ -915,7 +910,7 @@ Public Class RptSK3004_Out
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
-                        If .gudt項目Data(i_int).mintFlag = C_得意先 Or .gudt項目Data(i_int).mintFlag = C_得意先 Then
+                        If .gudt項目Data(i_int).mintFlag = 10 Or .gudt項目Data(i_int).mintFlag = 10 Then
                             intJ += 1
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
@@ -1046,7 +1041,7 @@ Public Class RptSK3004_Out
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
-                        If .gudt項目Data(i_int).mintFlag = C_得意先 Or .gudt項目Data(i_int).mintFlag = C_得意先 Then
+                        If .gudt項目Data(i_int).mintFlag = 10 Or .gudt項目Data(i_int).mintFlag = 10 Then
                             intJ += 1
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY

@@ -440,9 +440,7 @@ Public Class mFrmSK3004
             .CntFP.mcntFPcolFColor(C_F設定) = Color.Black
 
             '全Fkey表示
-            For intI = 1 To C_クラスT
-                ' The loop's upper bound is C_クラスT (24). Changing that constant changes how many
-                ' function keys are copied.
+            For intI = 1 To 24
                 .Fkey(intI) = .CntFP.mcntFPintF_FUNC(intI)
             Next
             .CntFP.cntsubFP_Disp(1)
@@ -937,12 +935,12 @@ Public Class mFrmSK3004
 
 #Region "全てのShownイベント"
     ''' <summary>
-    ''' When all stores are processed, focus moves to the season field only if the store item (index
-    ''' 1) uses a selection list. With a fixed store, it always moves there.
+    ''' When all stores are processed, focus moves to the season field only if the store item uses a
+    ''' selection list. With a fixed store, it always moves there.
     ''' </summary>
     Public Sub gFrmプリント範囲_ShownGo()
         If gintIni処理店舗 = 99999 Then
-            If gudt項目Data(1).mintFlag = 10 Or gudt項目Data(1).mintFlag = 11 Then
+            If gudt項目Data(C_店舗).mintFlag = 10 Or gudt項目Data(C_店舗).mintFlag = 11 Then
                 gFrmプリント範囲.txt季節From.Focus()
                 gFrmプリント範囲.txt季節From.SelectAll()
             End If
@@ -1053,7 +1051,7 @@ Public Class mFrmSK3004
 #Region "新規ボタンイベント"
     Public Sub gFrmプリント範囲_Disp_New_Go()
         If gintIni処理店舗 = 99999 Then
-            If gudt項目Data(1).mintFlag = 10 Or gudt項目Data(1).mintFlag = 11 Then
+            If gudt項目Data(C_店舗).mintFlag = 10 Or gudt項目Data(C_店舗).mintFlag = 11 Then
                 gFrmプリント範囲.txt季節From.Focus()
                 gFrmプリント範囲.txt季節From.SelectAll()
             End If
@@ -1074,9 +1072,7 @@ Public Class mFrmSK3004
 
         With gobjCommDB
 
-            ' The message number passed here is the integer value of C_委託T. Changing that constant
-            ' changes which message is shown.
-            If .FncGET_MSG(C_委託T, C_委託T) = True Then
+            If .FncGET_MSG(26, 26) = True Then
                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
             End If
         End With
@@ -1105,7 +1101,7 @@ Public Class mFrmSK3004
                 If fncCSV_Write_Head() = True Then
                     If fncCSV_Write_Item() = True Then
                         With gobjCommDB
-                            If .FncGET_MSG(C_レポートF, C_レポートF) = True Then
+                            If .FncGET_MSG(27, 27) = True Then
                                 gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                             End If
                         End With
@@ -1116,14 +1112,14 @@ Public Class mFrmSK3004
                 End If
             Case 1
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                    If .FncGET_MSG(21, 21) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(5)                  'メッセージ用
                 End With
             Case 2
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者T, C_担当者T) = True Then
+                    If .FncGET_MSG(22, 22) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(5)                  'メッセージ用
@@ -1241,9 +1237,7 @@ Public Class mFrmSK3004
             If CInt(objRow("GRUP")) <> 0 And CInt(objRow("GRUP")) <> 999 _
             And CInt(objRow("TENPO")) = 99999 Then
                 pstrData += objRow("GRUP").ToString & ","
-                ' The name table's MAIN key here is the integer value of C_レジT. Changing that
-                ' constant changes this lookup.
-                objValue3(0) = C_レジT
+                objValue3(0) = 30
                 objValue3(1) = objRow("GRUP")
                 prwFind = gdtbSname.Rows.Find(objValue3)
                 ' An unknown division code still writes a row. Message 87 stands in for the name,
@@ -1634,7 +1628,7 @@ Public Class mFrmSK3004
                         subプリント実行処理()
                         If mdecRec_Cnt > 0 Then
                             With gobjCommDB
-                                If .FncGET_MSG(C_レポートT, C_レポートT) = True Then
+                                If .FncGET_MSG(28, 28) = True Then
                                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                                 End If
                             End With
@@ -2005,9 +1999,7 @@ Public Class mFrmSK3004
         intCnt = gFrmプリント範囲.gFrm部門選択.mintBumon_Max
         With gFrm集計明細
             intPos = -1
-            ' The index here is the value of C_部門 (6), which matches the gPara基本(6) used for the
-            ' plain 部門 range.
-            .gPara基本(C_部門).blnWhereFlag = True
+            .gPara基本(6).blnWhereFlag = True
 
             ReDim .mudtBUMON_SET(-1)    '明細用部門テーブル初期化********
             .mintBUMON_Free_MAX = 0
@@ -2034,8 +2026,7 @@ Public Class mFrmSK3004
         intCnt = gFrmプリント範囲.gFrm仕入選択.mintSiire_Max
         With gFrm集計明細
             intPos = -1
-            ' C_仕入先 (7) is the same index as gPara基本(7) in the plain range path.
-            .gPara基本(C_仕入先).blnWhereFlag = True
+            .gPara基本(7).blnWhereFlag = True
             ReDim .mudtSIIRE_SET(-1)
             .mintSIIRE_Free_MAX = 0
             .mblnSiireFree = True
@@ -2058,8 +2049,7 @@ Public Class mFrmSK3004
         intCnt = gFrmプリント範囲.gFrmメーカー選択.mintmaker_Max
         With gFrm集計明細
             intPos = -1
-            ' C_メーカー (8) is the same index as gPara基本(8) in the plain range path.
-            .gPara基本(C_メーカー).blnWhereFlag = True
+            .gPara基本(8).blnWhereFlag = True
 
             ReDim .mudtMAKER_SET(-1)
             .mintMAKER_Free_MAX = 0
@@ -2124,21 +2114,21 @@ Public Class mFrmSK3004
         Select Case intCSV_Status
             Case 0
                 With gobjCommDB
-                    If .FncGET_MSG(C_レジF, C_レジF) = True Then
+                    If .FncGET_MSG(29, 29) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                 End With
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)                  'メッセージ用
             Case 1
                 With gobjCommDB
-                    If .FncGET_MSG(C_担当者F, C_担当者F) = True Then
+                    If .FncGET_MSG(21, 21) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(5)                  'メッセージ用
                 End With
             Case 2
                 With gobjCommDB
-                    If .FncGET_MSG(C_クラスF, C_クラスF) = True Then
+                    If .FncGET_MSG(23, 23) = True Then
                         gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                     End If
                     gFrmプリント範囲.CntFP.cntsubFP_Disp(5)                  'メッセージ用
@@ -2172,7 +2162,7 @@ Public Class mFrmSK3004
             .CntFP.cntsubFP_Disp(6)
 
             With gobjCommDB
-                If .FncGET_MSG(C_季節F, C_季節F) = True Then
+                If .FncGET_MSG(37, 37) = True Then
                     gFrmプリント範囲.CntFP.mcntFPstrMsg = .mstrMsg_1
                 End If
                 gFrmプリント範囲.CntFP.cntsubFP_Disp(5)                  'メッセージ用
@@ -2348,14 +2338,13 @@ Public Class mFrmSK3004
                 End If
 
             End If
-            ' Index 8 is C_メーカー. Flag 1 is a From-To range, and flags 10 or 11 mean a list picked
-            ' in the selection form.
-            If gudt項目Data(8).mintFlag = 1 Then
+            ' Flag 1 is a From-To range, and flags 10 or 11 mean a list picked in the selection form.
+            If gudt項目Data(C_メーカー).mintFlag = 1 Then
                 strMakerCode = " AND B.CD BETWEEN  " & _
                    CStr(CInt(.txtメーカーFrom.Text)) & " AND " & CStr(CInt(.txtメーカーTo.Text))
             Else
                 intCnt = gFrmプリント範囲.gFrmメーカー選択.mintmaker_Max
-                If gudt項目Data(8).mintFlag = 10 Or gudt項目Data(8).mintFlag = 11 Then
+                If gudt項目Data(C_メーカー).mintFlag = 10 Or gudt項目Data(C_メーカー).mintFlag = 11 Then
                     strMakerCode = " AND B.CD IN ( 0 "
                     For intI = 0 To intCnt - 1
                         If .gFrmメーカー選択.mudtmaker_SET(intI).blnSEL = True Then
