@@ -791,10 +791,8 @@ Public Class RptSK3004_Out
                             ' Asterisks are removed from the item name before it is printed as a
                             ' caption.
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            ' The From/To controls are cast to TextBox. If one of them is a
-                            ' different control type, the cast throws.
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt店舗From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt店舗To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt店舗From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt店舗To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -817,8 +815,8 @@ Public Class RptSK3004_Out
                                 drwNewRow = dtbTitle.NewRow
                                 drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                                 drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                                drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt年月From, System.Windows.Forms.TextBox).Text
-                                drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt年月To, System.Windows.Forms.TextBox).Text
+                                drwNewRow.Item("FROM") = gFrmプリント範囲.txt年月From.Text
+                                drwNewRow.Item("TO") = gFrmプリント範囲.txt年月To.Text
                                 drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                                 dtbTitle.Rows.Add(drwNewRow)
                             End If
@@ -830,8 +828,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt日付From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt日付To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt日付From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt日付To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -841,8 +839,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt大分類From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt大分類To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt大分類From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt大分類To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -852,8 +850,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt分類From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt分類To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt分類From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt分類To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -863,8 +861,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt部門From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt部門To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt部門From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt部門To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -884,8 +882,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt仕入先From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt仕入先To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt仕入先From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt仕入先To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -905,8 +903,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txtメーカーFrom, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txtメーカーTo, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txtメーカーFrom.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txtメーカーTo.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -926,8 +924,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt商品From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt商品To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt商品From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt商品To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -937,8 +935,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt得意先From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt得意先To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt得意先From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt得意先To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -948,8 +946,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt担当者From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt担当者To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt担当者From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt担当者To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -959,8 +957,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txtクラスFrom, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txtクラスTo, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txtクラスFrom.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txtクラスTo.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -970,8 +968,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt委託From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt委託To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt委託From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt委託To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -981,8 +979,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txtレポートFrom, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txtレポートTo, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txtレポートFrom.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txtレポートTo.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -992,8 +990,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txtレジFrom, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txtレジTo, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txtレジFrom.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txtレジTo.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -1003,8 +1001,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt品番From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt品番to, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt品番From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt品番to.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -1014,8 +1012,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txtカラーFrom, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txtカラーTo, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txtカラーFrom.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txtカラーTo.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -1025,8 +1023,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txtサイズFrom, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txtサイズTo, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txtサイズFrom.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txtサイズTo.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -1036,8 +1034,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt季節From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt季節To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt季節From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt季節To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If
@@ -1057,8 +1055,8 @@ Public Class RptSK3004_Out
                             drwNewRow = dtbTitle.NewRow
                             drwNewRow.Item("POSY") = .gudt項目Data(i_int).mintPosY
                             drwNewRow.Item("NAME") = Replace(.gudt項目Data(i_int).mstrName, "*", "")
-                            drwNewRow.Item("FROM") = CType(gFrmプリント範囲.txt年月日From, System.Windows.Forms.TextBox).Text
-                            drwNewRow.Item("TO") = CType(gFrmプリント範囲.txt年月日To, System.Windows.Forms.TextBox).Text
+                            drwNewRow.Item("FROM") = gFrmプリント範囲.txt年月日From.Text
+                            drwNewRow.Item("TO") = gFrmプリント範囲.txt年月日To.Text
                             drwNewRow.Item("TOFLAG") = .gudt項目Data(i_int).mintToTxtFlag
                             dtbTitle.Rows.Add(drwNewRow)
                         End If

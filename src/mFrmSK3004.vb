@@ -1273,10 +1273,10 @@ Public Class mFrmSK3004
             ' stock plus purchases plus transfers minus closing stock. For example, opening 1000,
             ' purchases 500, transfers -100, closing 900 and sales 800 give a cost of 500 and a
             ' profit of 300.
-            pstrData += CStr(CDec(objRow("URI_UKEI")) - CDec(CDec(objRow("BM_ZAI_UKEI")) + CDec(objRow("SIR_UKEI")) + CDec(objRow("IDO_UKEI")) - CDec(objRow("EM_ZAI_UKEI")))) & ","          '商品売買益
+            pstrData += CStr(CDec(objRow("URI_UKEI")) - (CDec(objRow("BM_ZAI_UKEI")) + CDec(objRow("SIR_UKEI")) + CDec(objRow("IDO_UKEI")) - CDec(objRow("EM_ZAI_UKEI")))) & ","          '商品売買益
 
             decArari_Ukei = 0
-            decArari_Ukei = CDec(objRow("URI_UKEI")) - CDec(CDec(objRow("BM_ZAI_UKEI")) + CDec(objRow("SIR_UKEI")) + CDec(objRow("IDO_UKEI")) - CDec(objRow("EM_ZAI_UKEI")))           '商品売買益
+            decArari_Ukei = CDec(objRow("URI_UKEI")) - (CDec(objRow("BM_ZAI_UKEI")) + CDec(objRow("SIR_UKEI")) + CDec(objRow("IDO_UKEI")) - CDec(objRow("EM_ZAI_UKEI")))           '商品売買益
 
             ' A zero profit or zero sales prints 0.00. Testing sales first prevents a division by
             ' zero. With profit 300 on sales 800 the margin is 300 / 800 * 100 = 37.50.
@@ -1293,10 +1293,10 @@ Public Class mFrmSK3004
 
                 pstrData += objRow("URI_DKEI").ToString & ","          '商品売上高
                 pstrData += objRow("EM_ZAI_DKEI").ToString & ","          '月末在庫高
-                pstrData += CStr(CDec(objRow("URI_DKEI")) - CDec(CDec(objRow("BM_ZAI_DKEI")) + CDec(objRow("SIR_DKEI")) + CDec(objRow("IDO_DKEI")) - CDec(objRow("EM_ZAI_DKEI")))) & ","          '商品売買益
+                pstrData += CStr(CDec(objRow("URI_DKEI")) - (CDec(objRow("BM_ZAI_DKEI")) + CDec(objRow("SIR_DKEI")) + CDec(objRow("IDO_DKEI")) - CDec(objRow("EM_ZAI_DKEI")))) & ","          '商品売買益
 
                 decArari_Dkei = 0
-                decArari_Dkei = CDec(objRow("URI_DKEI")) - CDec(CDec(objRow("BM_ZAI_DKEI")) + CDec(objRow("SIR_DKEI")) + CDec(objRow("IDO_DKEI")) - CDec(objRow("EM_ZAI_DKEI")))           '商品売買益
+                decArari_Dkei = CDec(objRow("URI_DKEI")) - (CDec(objRow("BM_ZAI_DKEI")) + CDec(objRow("SIR_DKEI")) + CDec(objRow("IDO_DKEI")) - CDec(objRow("EM_ZAI_DKEI")))           '商品売買益
 
                 If decArari_Dkei = 0 Or CDec(objRow("URI_DKEI")) = 0 Then
                     pstrData += Format(0, "###0.00") & ","      '益率
