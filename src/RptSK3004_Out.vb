@@ -458,9 +458,7 @@ Public Class RptSK3004_Out
     End Sub
 
     Private Sub RptSK3004_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
-        Dim i_col_max As Integer = gdtbMain.Columns.Count
         Dim key(1) As Object
-        Dim i_temp As Integer = 0
 
         ' Ends the report once every row counted at construction has been fetched. With an empty
         ' table this is true on the first call, and the report prints no detail rows.

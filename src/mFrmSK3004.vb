@@ -928,8 +928,6 @@ Public Class mFrmSK3004
 
 #Region "全てのキーイベント"
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As Integer)
-        Dim intI As Integer
-        intI = e
     End Sub
 #End Region
 
@@ -953,11 +951,6 @@ Public Class mFrmSK3004
 
 #Region "全てのChangedイベント"
     Public Sub gFrmプリント範囲_TxtChg(ByVal e As Integer)
-        Dim intI As Integer
-        intI = e
-        With gFrmプリント範囲
-
-        End With
     End Sub
 #End Region
 
@@ -966,14 +959,10 @@ Public Class mFrmSK3004
     ''' The cancel flag is cleared after every focus loss, so a cancel skips checking only once.
     ''' </summary>
     Public Sub gFrmプリント範囲_Lost(ByVal e As Integer)
-        Dim intI As Integer
-
-        intI = e
-
         If IsNothing(gFrmプリント範囲) Then Exit Sub
         With gFrmプリント範囲
             If .mblnChk_Cancel = False Then
-                Select Case intI
+                Select Case e
                     Case C_担当者
                 End Select
             End If
@@ -1066,8 +1055,6 @@ Public Class mFrmSK3004
 #Region "ＣＳＶ処理"
 
     Private Sub subＣＳＶ書出処理()
-        Dim strFile_Name As String
-
         Dim intCSV_Status As Integer
 
         With gobjCommDB
@@ -1091,7 +1078,6 @@ Public Class mFrmSK3004
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".CSV"
 
         gobjCommDB.pfcCSV_Write_Main()
-        strFile_Name = gobjCommDB.mstrCSV_Write_File_Name
         intCSV_Status = gobjCommDB.mintCSV_Write_Status
 
         ' Status 0 is the only case that writes data. The last-used CSV folder is remembered only
@@ -1188,34 +1174,12 @@ Public Class mFrmSK3004
     Private Function fncCSV_Write_Item() As Boolean
         Dim objRow As DataRow
         Dim prwFind As DataRow
-        Dim intI As Integer
         Dim pstrData As String
-        Dim pstrMsg As String
-        Dim intColumns As Integer
         Dim intRowCnt As Integer
-        Dim objValue As Object
-        Dim objValue1(0) As Object
         Dim objValue3(1) As Object
-        Dim objValue2(1) As Object
-        Dim objValue4(1) As Object
-        Dim decSZai_Ukei As Decimal
-        Dim decSir_Ukei As Decimal
-        Dim decIdo_Ukei As Decimal
-        Dim decUri_Ukei As Decimal
-        Dim decEZai_Ukei As Decimal
         Dim decArari_Ukei As Decimal
-
-        Dim decSZai_Dkei As Decimal
-        Dim decSir_Dkei As Decimal
-        Dim decIdo_Dkei As Decimal
-        Dim decUri_Dkei As Decimal
-        Dim decEZai_Dkei As Decimal
         Dim decArari_Dkei As Decimal
 
-        Dim dcPriKey(2) As DataColumn     '主キー用 
-
-
-        intColumns = gdtbMain.Columns.Count
         intRowCnt = 0
 
         gFrmプリント範囲.CntFP.mcntFPintPbar(0) = gdtbMain.Rows.Count
@@ -1574,9 +1538,6 @@ Public Class mFrmSK3004
     ''' The bar and message are cleared first so nothing from the previous action remains on screen.
     ''' </summary>
     Private Sub gFrmプリント範囲_Out(ByVal e As Integer)
-        Dim intI As Integer
-
-        intI = e
         Dim objFrmRptPrint As New mFrmRptPrint
         Dim intRetn As Integer
 
@@ -1585,7 +1546,7 @@ Public Class mFrmSK3004
             .CntFP.cntsubFP_Disp(6)
             .CntFP.mcntFPstrMsg = ""                 'メッセージ用の初期化
             .CntFP.cntsubFP_Disp(5)
-            Select Case intI
+            Select Case e
                 Case C_F設定
                     '設定ボタン押下時
                     Dim objFrm設定 As New FrmSK3004_設定
@@ -1663,7 +1624,6 @@ Public Class mFrmSK3004
 
             End Select
         End With
-        intI = Nothing
 
     End Sub
 #End Region
@@ -2097,8 +2057,6 @@ Public Class mFrmSK3004
     ''' file name was chosen, and only then is the report sent to PDF.
     ''' </summary>
     Private Function subPDFFile_Out() As Integer
-        Dim strFile_Name As String
-
         Dim intCSV_Status As Integer
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
         gobjCommDB.mstrCSV_Write_Path = gstrIniPDF_PATH
@@ -2108,7 +2066,6 @@ Public Class mFrmSK3004
         gobjCommDB.mstrCSV_Write_Filter_Chk = ".PDF"
 
         gobjCommDB.pfcCSV_Write_Main()
-        strFile_Name = gobjCommDB.mstrCSV_Write_File_Name
         intCSV_Status = gobjCommDB.mintCSV_Write_Status
 
         Select Case intCSV_Status
@@ -2150,8 +2107,6 @@ Public Class mFrmSK3004
         Dim dtbDT As DataTable
         Dim dvwDV As DataView
         Dim drwRow As DataRowView
-
-        Dim decZaiURI As Decimal
 
         'プリント開始時にメイン以外を対象にカーソルセット*****************
         With gFrmプリント範囲
