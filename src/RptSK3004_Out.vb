@@ -42,7 +42,7 @@ Public Class RptSK3004_Out
     ''' <summary>
     ''' Row counter for the alternating shading in Detail_Format.
     ''' </summary>
-    Dim i As Integer = 1
+    Dim mintDetailCnt As Integer = 1
     Dim mintGyo As Integer
     Dim mintDataMax As Integer
     ''' <summary>
@@ -436,7 +436,7 @@ Public Class RptSK3004_Out
 
         ' The shading counter restarts at 0 for each run, so the first detail row is shaded (0 Mod
         ' 2 = 0) and every second row after it.
-        i = 0
+        mintDetailCnt = 0
         mintPage = 0
         mintGyo = 0
         mbln1LinePrint = True
@@ -457,7 +457,7 @@ Public Class RptSK3004_Out
 
     End Sub
 
-    Private Sub RptSK3004_Out2_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
+    Private Sub RptSK3004_Out_FetchData(ByVal sender As Object, ByVal eArgs As DataDynamics.ActiveReports.ActiveReport.FetchEventArgs) Handles MyBase.FetchData
         Dim key(1) As Object
 
         ' Ends the report once every row counted at construction has been fetched. With an empty
@@ -585,14 +585,14 @@ Public Class RptSK3004_Out
                               Me.txtMAKER_NM.Text)
 
         ' Alternating shading depends only on the count of formatted rows, not on the data.
-        If i Mod 2 = 0 Then
+        If mintDetailCnt Mod 2 = 0 Then
             Me.Detail.BackColor = Color.Gainsboro
         Else
             ' The same Detail section formats every row, so the colour must be reset here or the
             ' shading would carry over. Assigning Nothing to a Color gives Color.Empty.
             Me.Detail.BackColor = Nothing
         End If
-        i = i + 1
+        mintDetailCnt = mintDetailCnt + 1
     End Sub
 
     ''' <summary>

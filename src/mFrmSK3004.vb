@@ -1176,7 +1176,7 @@ Public Class mFrmSK3004
         Dim prwFind As DataRow
         Dim pstrData As String
         Dim intRowCnt As Integer
-        Dim objValue3(1) As Object
+        Dim objKey(1) As Object
         Dim decArari_Ukei As Decimal
         Dim decArari_Dkei As Decimal
 
@@ -1201,9 +1201,9 @@ Public Class mFrmSK3004
             If CInt(objRow("GRUP")) <> 0 And CInt(objRow("GRUP")) <> 999 _
             And CInt(objRow("TENPO")) = 99999 Then
                 pstrData += objRow("GRUP").ToString & ","
-                objValue3(0) = 30
-                objValue3(1) = objRow("GRUP")
-                prwFind = gdtbSname.Rows.Find(objValue3)
+                objKey(0) = 30
+                objKey(1) = objRow("GRUP")
+                prwFind = gdtbSname.Rows.Find(objKey)
                 ' An unknown division code still writes a row. Message 87 stands in for the name,
                 ' and nothing is written in its place if that message is missing.
                 If prwFind Is Nothing Then
@@ -1596,7 +1596,7 @@ Public Class mFrmSK3004
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)                  'メッセージ用
                             ' gintPrintType selects the output: 1 is the F5 screen display, 2 is
                             ' F6 immediate print and 3 is F7 PDF.
-                            intRetn = subPDFFile_Out()
+                            intRetn = fncPDFFile_Out()
                             If intRetn = 0 Then
                                 gintPrintType = 3
                                 objFrmRptPrint.ShowDialog()
@@ -1632,7 +1632,7 @@ Public Class mFrmSK3004
     ''' With none ticked, no rows would be built.
     ''' </summary>
     Private Function fnc実行条件チェック() As Boolean
-        Dim blnErr As Boolean = True
+        Dim blnOK As Boolean = True
         With gFrmプリント範囲
             If .mblnERR_On = True Then
                 With gobjCommDB
@@ -1641,8 +1641,8 @@ Public Class mFrmSK3004
                     End If
                 End With
                 .CntFP.cntsubFP_Disp(5)                  'メッセージ用
-                blnErr = False
-                Return blnErr
+                blnOK = False
+                Return blnOK
             End If
             If .chk1_1.Checked = False And .chk1_2.Checked = False _
             And .chk1_3.Checked = False Then
@@ -1652,12 +1652,12 @@ Public Class mFrmSK3004
                     End If
                 End With
                 .CntFP.cntsubFP_Disp(5)                  'メッセージ用
-                blnErr = False
-                Return blnErr
+                blnOK = False
+                Return blnOK
 
             End If
         End With
-        Return blnErr
+        Return blnOK
 
     End Function
 #Region "FuncButton"
@@ -2056,7 +2056,7 @@ Public Class mFrmSK3004
     ''' The PDF path is chosen through the CSV dialog routine with a PDF filter. Status 0 means a
     ''' file name was chosen, and only then is the report sent to PDF.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
         Dim intCSV_Status As Integer
         gobjCommDB.mstrCSV_Write_Title = Replace(Replace(gHeaderTitle, "　", ""), " ", "") & "ＰＤＦ書出し"
         gobjCommDB.mstrCSV_Write_Path = gstrIniPDF_PATH
@@ -2102,7 +2102,7 @@ Public Class mFrmSK3004
         Return intCSV_Status
     End Function
     Private Sub subプリント実行処理()
-        Dim strSQL As String = "GRUP , TENPO , MAKER "
+        Dim strSort As String = "GRUP , TENPO , MAKER "
 
         Dim dtbDT As DataTable
         Dim dvwDV As DataView
@@ -2216,7 +2216,7 @@ Public Class mFrmSK3004
             ' Sorting on GRUP, TENPO, MAKER puts each division's store rows first and its TENPO
             ' 99999 total after them. The GRUP 999 all-stores total comes last, provided division
             ' codes stay below 999.
-            dvwDV.Sort = strSQL
+            dvwDV.Sort = strSort
 
             For Each drwRow In dvwDV
                 dtbDT.ImportRow(drwRow.Row)
